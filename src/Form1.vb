@@ -83,6 +83,12 @@ Public Class Form1
 
     End Sub
 
+    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ' Under Mono each WebBrowser makes its window in its constructor, before it has a parent; the
+        ' window joins the form when the form shows, above the Opciones group. This raises the group.
+        GroupBox1.SendToBack() : GroupBox1.BringToFront()
+    End Sub
+
     Private Sub Form1_Leave(sender As Object, e As EventArgs) Handles Me.Leave
         EliminarTemporales()
         End
@@ -189,7 +195,7 @@ Public Class Form1
         Ano = Now.Year
         Fecha = Dia & "/" & Mes & "/" & Ano
 
-        If TurnoSer <> "" Then TurnoSer = Turno
+        If TurnoSer = "" Then TurnoSer = Turno
         If FechaServidor <> "" Then FechaServidor = Fecha
         Dim IniciarReservaRemota As Boolean = False
         Dim FilaEquipoRemoto As Integer = 0
@@ -381,7 +387,7 @@ Public Class Form1
                     TextPosFin = InStr(TextPos, TextoHora, "Hora", CompareMethod.Text)
                     FechaServidor = Trim(Mid(TextoHora, TextPos + 1, TextPosFin - TextPos - 3))
                     FechaServidor = DateValue(FechaServidor)
-                    DiaSer = Day(FechaServidor)
+                    DiaSer = DateAndTime.Day(FechaServidor)
                     MesSer = Month(FechaServidor)
                     AnoSer = Year(FechaServidor)
                     MinutosSer = Mid(HoraServidor, 4, 2)
@@ -432,7 +438,7 @@ Public Class Form1
 
             Case Else
                 FechaServidor = Now.Date
-                DiaSer = Day(FechaServidor)
+                DiaSer = DateAndTime.Day(FechaServidor)
                 MesSer = Month(FechaServidor)
                 AnoSer = Year(FechaServidor)
                 MinutosSer = Now.Minute
@@ -503,7 +509,7 @@ Public Class Form1
         TerminarPractica()
     End Sub
 
-    Private Sub cmbProblemas_Click(sender As Object, e As EventArgs)
+    Private Sub cmbProblemas_Click(sender As Object, e As EventArgs) Handles cmbProblemas.Click
 
         RunCommandCom("C:\windows\explorer.exe " & Application.StartupPath & "\Eliminar_archivos_temporales_de_internet_explorer.pdf", "", True)
         KillCMD()

@@ -1,0 +1,13 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My
+
+    Partial Friend Class MyApplication
+
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.reservaspractica.Ppal
+        End Sub
+    End Class
+End Namespace
