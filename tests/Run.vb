@@ -79,7 +79,8 @@ Public Class Run
     End Sub
 
     Public Shared Function Command(program As String, arguments As String) As String
-        Using started = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Using started = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            started.BeginErrorReadLine() ' xdotool's word when a window closes while it searches
             Dim text = started.StandardOutput.ReadToEnd()
             started.WaitForExit()
             Return text

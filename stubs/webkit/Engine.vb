@@ -1,8 +1,9 @@
 ' Stand-in for a browser engine: what Mono's WinForms WebBrowser calls, through mono-webkit.dll's
-' Mono.WebKit.WebBrowser (written by Program.vb), when MONO_BROWSER_ENGINE=webkit. It renders nothing. Navigate loads the page over HTTP and raises the load
-' events (Navigating, Navigated, DocumentCompleted) once, on the UI thread, after the call has returned;
-' it follows <meta http-equiv="refresh">; Ctrl+A then Ctrl+C put the page on the clipboard as Html and
-' Text. WEB_STANDIN_URL points every address at the web stand-in: https://host/path is loaded from
+' Mono.WebKit.WebBrowser (written by Program.vb), when MONO_BROWSER_ENGINE=webkit. It renders nothing.
+' Navigate loads the page over HTTP and raises the load events (Navigating, Navigated,
+' DocumentCompleted) once, on the UI thread, after the call has returned; it follows
+' <meta http-equiv="refresh">; Ctrl+A then Ctrl+C put the page on the clipboard as Html and Text.
+' WEB_STANDIN_URL points every address at the web stand-in: https://host/path is loaded from
 ' WEB_STANDIN_URL & "host/path".
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -101,12 +102,6 @@ Namespace Global.Mono.WebKit
         Public ReadOnly Property Navigation As INavigation
             Get
                 Return CType(CObj(Me), INavigation)
-            End Get
-        End Property
-
-        Public ReadOnly Property Initialized As Boolean
-            Get
-                Return Host IsNot Nothing
             End Get
         End Property
 
