@@ -23,11 +23,17 @@ Public Class ClaseTests
         Click("^Ingresar$")
     End Sub
 
+    ''' <summary>Enters a PIN valid for turno 10-12 on B14-209-05 and answers Yes; returns the id of the
+    ''' AnyDesk that connects.</summary>
+    Private Shared Function Connect(run As Run) As String
+        Enter(Pin("18122026", "10-12", "B14-209-05", DocId))
+        Click("^Yes$")
+        Return run.WaitLog("\[(\d+)\] AnyDesk\.exe connected to b14_209_05@ad with password <ANYDESK_PASSWORD>", 20).Groups(1).Value
+    End Function
+
     Public Shared Sub ValidPinConnectsToTheComputer()
         Using run As New Run("2026-12-18 10:30:00")
-            Enter(Pin("18122026", "10-12", "B14-209-05", DocId))
-            Click("^Yes$")
-            run.WaitLog("AnyDesk\.exe connected to b14_209_05@ad with password <ANYDESK_PASSWORD>", 20)
+            Connect(run)
             WaitWindow("^Conectar de Nuevo$", 10)
         End Using
     End Sub
@@ -46,20 +52,15 @@ Public Class ClaseTests
 
     Public Shared Sub SessionCountsDownAndEndsWithTheTurno()
         Using run As New Run("2026-12-18 11:58:00")
-            Enter(Pin("18122026", "10-12", "B14-209-05", DocId))
-            Click("^Yes$")
-            Dim client = run.WaitLog("\[(\d+)\] AnyDesk\.exe connected to b14_209_05@ad", 20).Groups(1).Value
+            Dim client = Connect(run)
             WaitWindow("^Termina en: 0 Horas y 1 Minutos$", 75)
-            run.WaitExit(75)
-            run.WaitLog("taskkill ended anydesk.exe process " & client & "\n", 10)
+            run.WaitEnd(client, 75)
         End Using
     End Sub
 
     Public Shared Sub ConectarDeNuevoConnectsAgain()
         Using run As New Run("2026-12-18 10:30:00")
-            Enter(Pin("18122026", "10-12", "B14-209-05", DocId))
-            Click("^Yes$")
-            run.WaitLog("connected to b14_209_05@ad", 20)
+            Connect(run)
             Click("^Conectar de Nuevo$")
             Click("^Yes$")
             Wait(Function() Regex.Matches(run.Log, "connected to b14_209_05@ad").Count = 2, 20, "a second connection:" & vbLf & run.Log)

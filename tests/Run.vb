@@ -62,8 +62,10 @@ Public Class Run
         Command("xdotool", "type --delay 60 """ & text & """")
     End Sub
 
-    Public Sub WaitExit(seconds As Integer)
+    ''' <summary>Waits for the program to end, and for the AnyDesk with that id to be ended.</summary>
+    Public Sub WaitEnd(anyDesk As String, seconds As Integer)
         Wait(Function() Started.HasExited, seconds, "the program to end")
+        WaitLog("taskkill ended anydesk.exe process " & anyDesk & "\n", 10)
     End Sub
 
     Public Shared Sub Wait(condition As Func(Of Boolean), seconds As Integer, what As String)

@@ -42,8 +42,7 @@ Public Class StartTests
             Dim client = run.WaitLog("\[(\d+)\] AnyDesk\.exe client started").Groups(1).Value
             Click("^Ingresar$")
             Click("^Salir$")
-            run.WaitExit(30)
-            run.WaitLog("taskkill ended anydesk.exe process " & client & "\n", 10)
+            run.WaitEnd(client, 30)
         End Using
     End Sub
 
