@@ -27,7 +27,8 @@ Module Program
             Next
         Finally
             openbox.Kill()
-            xvfb.Kill()
+            Run.Command("kill", CStr(xvfb.Id)) ' ended so, Xvfb frees its display
+            xvfb.WaitForExit()
         End Try
         Console.WriteLine(passed & " passed, " & failed & " failed")
         Return If(failed = 0, 0, 1)

@@ -3,8 +3,9 @@
 ' WEB_STANDIN_PORT (8089 if unset), serves https://host/path as http://127.0.0.1:port/host/path.
 ' The engine stand-in renders no forms, so each page says what the student does there, and the two
 ' actions on the site (log in and press Buscar; choose the dependency and press Consultar) are played
-' by a meta refresh after a short delay. The reservations come from the file RESERVAS_FILE: a line a reservation, fields split by ";":
-' fecha (dd/mm/yyyy, or "hoy"), turno, bloque, sala, equipo, dependencia, estado, asistencia.
+' by a meta refresh after a short delay. The reservations come from the file RESERVAS_FILE: a line a
+' reservation, fields split by ";": fecha (dd/mm/yyyy, or "hoy"), turno, bloque, sala, equipo,
+' dependencia, estado, asistencia.
 Imports System.IO
 Imports System.Net
 
