@@ -48,8 +48,12 @@ Public Class Run
     End Function
 
     Public Shared Function WaitWindow(pattern As String, Optional seconds As Integer = 60) As String
-        Wait(Function() Windows(pattern).Length > 0, seconds, "a window " & pattern)
-        Return Windows(pattern)(0)
+        Dim found As String() = {}
+        Wait(Function()
+                 found = Windows(pattern)
+                 Return found.Length > 0
+             End Function, seconds, "a window " & pattern)
+        Return found(0)
     End Function
 
     ''' <summary>Clicks the window (a button, a label) at x, y from its corner.</summary>
