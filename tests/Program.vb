@@ -5,7 +5,8 @@ Imports System.Reflection
 
 Module Program
 
-    Function Main() As Integer
+    ''' <summary>Arguments, if any, pick the tests whose names hold one of them.</summary>
+    Function Main(args As String()) As Integer
         Dim number = Enumerable.Range(90, 10).First(Function(n) Not File.Exists("/tmp/.X" & n & "-lock"))
         Environment.SetEnvironmentVariable("DISPLAY", ":" & number)
         Dim xvfb = Process.Start("Xvfb", ":" & number & " -screen 0 1280x1024x24")
@@ -15,7 +16,7 @@ Module Program
         Dim passed = 0, failed = 0
         Try
             For Each test In GetType(Program).Assembly.GetTypes().Where(Function(t) t.Name.EndsWith("Tests")).SelectMany(Function(t) t.GetMethods(BindingFlags.Public Or BindingFlags.Static))
-                If args().Length > 0 AndAlso Not args().Any(Function(a) test.Name.Contains(a)) Then Continue For
+                If args.Length > 0 AndAlso Not args.Any(Function(a) test.Name.Contains(a)) Then Continue For
                 Try
                     test.Invoke(Nothing, Nothing)
                     passed += 1
@@ -32,9 +33,5 @@ Module Program
         End Try
         Console.WriteLine(passed & " passed, " & failed & " failed")
         Return If(failed = 0, 0, 1)
-    End Function
-
-    Private Function args() As String()
-        Return Environment.GetCommandLineArgs().Skip(1).ToArray()
     End Function
 End Module

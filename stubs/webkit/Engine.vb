@@ -16,7 +16,6 @@ Namespace Global.Mono.WebKit
     Public Class Engine
 
         Private Shared Focused As Engine
-        Private Shared ReadOnly Keys As New KeyFilter()
         Private Host As Control
         Private Address As String = "about:blank"
         Private Html As String = ""
@@ -24,9 +23,12 @@ Namespace Global.Mono.WebKit
         Private Loading As Integer
         Private WithEvents Refresh As New Timer()
 
+        Shared Sub New()
+            Application.AddMessageFilter(New KeyFilter())
+        End Sub
+
         Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean
             Host = Control.FromHandle(handle)
-            If Keys.Added = False Then Application.AddMessageFilter(Keys) : Keys.Added = True
             Return True
         End Function
 
@@ -80,7 +82,6 @@ Namespace Global.Mono.WebKit
         ''' <summary>Sees the keys that reach the program: Ctrl+A selects the focused page, Ctrl+C copies it.</summary>
         Private Class KeyFilter
             Implements IMessageFilter
-            Public Added As Boolean
 
             Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
                 If m.Msg <> &H100 OrElse Control.ModifierKeys <> Windows.Forms.Keys.Control OrElse Focused Is Nothing Then Return False

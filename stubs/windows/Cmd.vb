@@ -76,9 +76,10 @@ Module Cmd
     ''' the command line, so where that path is missing, a "/" is put back where a folder's name ends.</summary>
     Private Function LocalFile(windowsPath As String) As String
         Dim local = LocalPath(windowsPath)
+        If File.Exists(local) Then Return local
         Dim split = Enumerable.Range(1, Math.Max(0, local.Length - 1)).FirstOrDefault(
             Function(i) Directory.Exists(local.Substring(0, i)) AndAlso File.Exists(local.Substring(0, i) & "/" & local.Substring(i)))
-        Return If(File.Exists(local) OrElse split = 0, local, local.Substring(0, split) & "/" & local.Substring(split))
+        Return If(split = 0, local, local.Substring(0, split) & "/" & local.Substring(split))
     End Function
 
     ''' <summary>A Windows path as this machine names it: no drive letter, "/" for "\".</summary>
