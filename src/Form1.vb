@@ -116,6 +116,7 @@ Public Class Form1
         On Error Resume Next
         My.Computer.Clipboard.Clear() 'clipboard borra el contenido del portapapeles
         Texto = "" 'texto es la variable que se crea en los modulos
+        Dim Limite As Date = Now.AddSeconds(10)
         Do
             WebBrowser1.Document.Focus()
             SendKeys.SendWait("^(a)") 'toma todo lo que hay en la pagina
@@ -123,8 +124,8 @@ Public Class Form1
             Texto = My.Computer.Clipboard.GetDataObject().GetData(DataFormats.Html) 'toma el portapapeles y lo trata como Html
             TextoHora = My.Computer.Clipboard.GetDataObject().GetData(DataFormats.Text)
             TextPos = InStr(1, TextoHora, "Hora :", CompareMethod.Text)
-            HoraServidor = Trim(Mid(HoraServidor, TextPos + 6, 3))
-        Loop While Texto = ""
+            HoraServidor = Trim(Mid(TextoHora, TextPos + 6, 3))
+        Loop While Texto = "" And Now < Limite
         TextPos = 1 'textpos indica la posicion del dato en el HTML
         TextPos = InStr(1, Texto, "registros consultados:", CompareMethod.Text)
         If (TextPos = 0) Then
@@ -203,7 +204,7 @@ Public Class Form1
         Dim ValorHoraMenor As Integer = 22
         Dim ValorHoraMayor As Integer = -1
         For Fila = 0 To ContAsistidos
-            If Datos(Fila, 1) = FechaServidor And Datos(Fila, 2) = TurnoSer And Datos(Fila, 2) = "Reservada" Then
+            If Datos(Fila, 1) = FechaServidor And Datos(Fila, 2) = TurnoSer And Datos(Fila, 7) = "Reservada" Then
                 If Val(Mid(Datos(Fila, 2), 1, 2)) < ValorHoraMenor Then ValorHoraMenor = Val(Mid(Datos(Fila, 2), 1, 2))
                 If Val(Mid(Datos(Fila, 2), 4, 2)) > ValorHoraMayor Then ValorHoraMayor = Val(Mid(Datos(Fila, 2), 4, 2))
             End If
@@ -237,6 +238,7 @@ Public Class Form1
                         End If
                     End If
                 Next
+                HoraTerm = ValorHoraMayor
                 Exit For
             End If
         Next
@@ -370,6 +372,7 @@ Public Class Form1
                 WebBrowser2.Document.Focus()
                 My.Computer.Clipboard.Clear()
                 Texto = ""
+                Dim Limite As Date = Now.AddSeconds(10)
                 Do
 
                     WebBrowser2.Document.Focus()
@@ -393,7 +396,7 @@ Public Class Form1
                     MinutosSer = Mid(HoraServidor, 4, 2)
                     HoraSer = Mid(HoraServidor, 1, 2)
 
-                Loop While TextoHora = ""
+                Loop While TextoHora = "" And Now < Limite
 
                 If HoraSer Mod 2 = 1 Then
                     HoraSer = HoraSer - 1

@@ -52,8 +52,8 @@ Module Module1
         If My.Computer.FileSystem.FileExists(Archivo1) Then
             md5 = New Security.Cryptography.MD5CryptoServiceProvider()
             archivo = New IO.FileStream(Archivo1, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
-            archivo = New IO.FileStream(Archivo1, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
             md5.ComputeHash(archivo)
+            archivo.Close()
             fs = CreateObject("Scripting.FileSystemObject")
             MiArchivo = fs.GetFile(Archivo1)
             Dim hash() As Byte

@@ -47,7 +47,7 @@ Public Class Ppal
             PinEquipo = Mid(PinEquipo, 9, 2)
             ' This runs last because the lines above read the whole PIN. It keeps the text between
             ' the first two underscores, e.g. 31511.
-            Pin = Mid(Pin, InStr(1, Pin, "_") + 1, InStr(7, Pin, "_") - 1 - InStr(1, Pin, "_")) 'DocID
+            Pin = Mid(Pin, InStr(1, Pin, "_") + 1, Math.Max(0, InStr(7, Pin, "_") - 1 - InStr(1, Pin, "_"))) 'DocID
             PinDocId = Trim(txtDocId.Text)
         End If
 

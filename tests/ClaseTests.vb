@@ -38,14 +38,12 @@ Public Class ClaseTests
         End Using
     End Sub
 
-    Public Shared Sub WrongCodeOrTurnoReturnsToPpal()
-        For Each wrong In {"10-12_12345_B14-209-05", Pin("18122026", "08-10", "B14-209-05", DocId)}
+    Public Shared Sub WrongCodeTurnoOrMalformedPinReturnsToPpal()
+        For Each wrong In {"10-12_12345_B14-209-05", Pin("18122026", "08-10", "B14-209-05", DocId), "123456"}
             Using run As New Run("2026-12-18 10:30:00")
                 Enter(wrong)
                 Click("^OK$")
-                WaitWindow("Escritorios Remotos", 10)
-                Wait(Function() Windows("^Ingreso a Escritorio Remoto$").Length = 0, 10, "Form1 to close")
-                Check(Not run.Log.Contains("connected to"), "no connection:" & vbLf & run.Log)
+                run.WaitPpalWithoutConnection()
             End Using
         Next
     End Sub

@@ -37,9 +37,27 @@ Public Class PracticaTests
                              Reserva("17/12/2026", "10-12", "14", "209", "5", "Reservada"),
                              Reserva("18/12/2026", "10-12", "14", "209", "5", "Cancelada"))
             Connect(run, "^OK$")
-            WaitWindow("Escritorios Remotos", 10)
-            Wait(Function() Windows("^Ingreso a Escritorio Remoto$").Length = 0, 10, "Form1 to close")
-            Check(Not run.Log.Contains("connected to"), "no connection:" & vbLf & run.Log)
+            run.WaitPpalWithoutConnection()
+        End Using
+    End Sub
+
+    Public Shared Sub PageNotCopiedWhileMinimizedIsNotFoundAndReturnsToPpal()
+        Using run As New Run(Now, Reserva("18/12/2026", "10-12", "14", "209", "5", "Reservada"))
+            Click("^Ingresar$")
+            WaitWindow("^3\. Seleccione la dependencia", 60)
+            Command("xdotool", "windowminimize " & WaitWindow("^Ingreso a Escritorio Remoto$"))
+            Click("^OK$")
+            run.WaitPpalWithoutConnection()
+        End Using
+    End Sub
+
+    Public Shared Sub ConsecutiveReservationsKeepTheSessionPastTheFirstTurno()
+        Using run As New Run("2026-12-18 11:58:30", Reserva("18/12/2026", "10-12", "14", "209", "5", "Reservada"),
+                             Reserva("18/12/2026", "12-14", "14", "209", "5", "Reservada"))
+            Connect(run, "^Yes$")
+            WaitWindow("^Termina en: 2 Horas y 0 Minutos$", 120)
+            Threading.Thread.Sleep(3000)
+            Check(Not run.Started.HasExited, "the session to go on after 12:00")
         End Using
     End Sub
 

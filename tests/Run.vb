@@ -72,6 +72,13 @@ Public Class Run
         WaitLog("taskkill ended anydesk.exe process " & anyDesk & "\n", 10)
     End Sub
 
+    ''' <summary>Waits for Ppal to show again and Form1 to close, with no AnyDesk connected.</summary>
+    Public Sub WaitPpalWithoutConnection()
+        WaitWindow("Escritorios Remotos", 10)
+        Wait(Function() Windows("^Ingreso a Escritorio Remoto$").Length = 0, 10, "Form1 to close")
+        Check(Not Log.Contains("connected to"), "no connection:" & vbLf & Log)
+    End Sub
+
     Public Shared Sub Wait(condition As Func(Of Boolean), seconds As Integer, what As String)
         Dim limit = Date.UtcNow.AddSeconds(seconds)
         Do Until condition()
