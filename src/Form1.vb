@@ -34,13 +34,11 @@ Public Class Form1
                 Else
                     HoraTerm = CStr(Hora + 2)
                 End If
-                Dim HoraSinComp As String = " "
                 Turno = HoraIni & "-" & HoraTerm
                 Dia = Now.Day
                 If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
                 Mes = Now.Month
                 If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
-                Dim Fila As Integer = 0
                 Ano = Now.Year
                 Fecha = Dia & "/" & Mes & "/" & Ano
 
@@ -258,7 +256,6 @@ Public Class Form1
 
         Password = "<ANYDESK_PASSWORD>"
         Dim Programa = Application.StartupPath & "\AnyDesk.exe"
-        Dim Params = "" & Programa & ""
         If My.Computer.FileSystem.FileExists(Programa) Then
             Dim Resultado As String = MsgBox("Tenga en cuenta: " & vbCr & vbCr &
                                              "- Una vez termine su práctica Cierre la ventana del escritorio remoto" & vbCr & vbCr &
@@ -270,12 +267,12 @@ Public Class Form1
             If Resultado = 6 And AnydeskIniciado = False Then
                 If Metodo = 1 Then
                     If Equipo IsNot Nothing AndAlso System.Text.RegularExpressions.Regex.IsMatch(Equipo, "^[A-Za-z0-9_@.-]+$") Then
-                        RunCommandCom("echo " & Password & " | " & """" & Params & """" & " " & Equipo & " --with-password", "", True)
+                        RunCommandCom("echo " & Password & " | " & """" & Programa & """" & " " & Equipo & " --with-password", "", True)
                     End If
                 Else
                     Equipo = "b14_" & PinSala & "_" & PinEquipo & "@ad"
                     If System.Text.RegularExpressions.Regex.IsMatch(Equipo, "^[A-Za-z0-9_@.-]+$") Then
-                        RunCommandCom("echo " & Password & " | " & """" & Params & """" & " " & Equipo & " --with-password", "", True)
+                        RunCommandCom("echo " & Password & " | " & """" & Programa & """" & " " & Equipo & " --with-password", "", True)
                     End If
                 End If
 
@@ -327,14 +324,12 @@ Public Class Form1
         Else
             HoraTerm = CStr(Hora + 2)
         End If
-        Dim HoraSinComp As String = " "
         Turno = HoraIni & "-" & HoraTerm
         Dia = Now.Day
         If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
         Mes = Now.Month
         If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
 
-        Dim Fila As Integer = 0
         Ano = Now.Year
         Fecha = Dia & "/" & Mes & "/" & Ano
         Select Case Completo
@@ -358,7 +353,6 @@ Public Class Form1
                 Else
                     HoraTerm = CStr(Hora + 2)
                 End If
-                HoraSinComp = " "
                 Turno = HoraIni & "-" & HoraTerm
                 TurnoSer = HoraIni & "-" & HoraTerm
                 Dia = Now.Day
@@ -418,11 +412,9 @@ Public Class Form1
                 Else
                     HoraTermsSer = CStr(HoraSer + 2)
                 End If
-                HoraSinComp = " "
                 TurnoSer = HoraIniSer & "-" & HoraTermsSer
                 If DiaSer.Length = 1 Then DiaSer = "0" & DiaSer.ToString()
                 If MesSer.Length = 1 Then MesSer = "0" & MesSer.ToString()
-                Fila = 0
                 FechaServidor = DiaSer & "/" & MesSer & "/" & AnoSer
                 TiempoTermina = 60
                 Timer1.Enabled = True

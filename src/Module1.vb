@@ -48,14 +48,11 @@ Module Module1
         ArchvosIdentico = False
         Dim md5 As Security.Cryptography.MD5CryptoServiceProvider
         Dim archivo As IO.FileStream
-        Dim fs, MiArchivo
         If My.Computer.FileSystem.FileExists(Archivo1) Then
             md5 = New Security.Cryptography.MD5CryptoServiceProvider()
             archivo = New IO.FileStream(Archivo1, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
             md5.ComputeHash(archivo)
             archivo.Close()
-            fs = CreateObject("Scripting.FileSystemObject")
-            MiArchivo = fs.GetFile(Archivo1)
             Dim hash() As Byte
             hash = md5.Hash
             Dim str As New System.Text.StringBuilder

@@ -69,9 +69,8 @@ Public Class Ppal
         System.Threading.Thread.Sleep(3000)
 
         Dim ProgramPath As String = Application.StartupPath & "\AnyDesk.exe"
-        Dim ProgramPathCompleto As String = "" & ProgramPath & ""
         ' The path is quoted so a startup folder with spaces stays one argument.
-        RunCommandCom("""" & ProgramPathCompleto & """", "", True)
+        RunCommandCom("""" & ProgramPath & """", "", True)
 
         System.Threading.Thread.Sleep(3000)
 
