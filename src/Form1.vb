@@ -36,9 +36,9 @@ Public Class Form1
                 End If
                 Turno = HoraIni & "-" & HoraTerm
                 Dia = Now.Day
-                If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
+                If Dia.Length = 1 Then Dia = "0" & Dia
                 Mes = Now.Month
-                If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
+                If Mes.Length = 1 Then Mes = "0" & Mes
                 Ano = Now.Year
                 Fecha = Dia & "/" & Mes & "/" & Ano
 
@@ -187,9 +187,9 @@ Public Class Form1
         End If
         Turno = HoraIni & "-" & HoraTerm
         Dia = Now.Day
-        If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
+        If Dia.Length = 1 Then Dia = "0" & Dia
         Mes = Now.Month
-        If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
+        If Mes.Length = 1 Then Mes = "0" & Mes
         Dim Fila As Integer = 0
         Ano = Now.Year
         Fecha = Dia & "/" & Mes & "/" & Ano
@@ -214,7 +214,7 @@ Public Class Form1
                 Sala = Datos(Fila, 4)
                 Equipo = Datos(Fila, 5)
 
-                If Equipo < 10 Then Equipo = "0" & Equipo Else Equipo = Equipo
+                If Equipo < 10 Then Equipo = "0" & Equipo
                 Dim Base As String
                 If Sala = "209" And Bloque = "14" Or Sala = "313" And Bloque = "10" Then
                     Base = "-"
@@ -257,14 +257,14 @@ Public Class Form1
         Password = "<ANYDESK_PASSWORD>"
         Dim Programa = Application.StartupPath & "\AnyDesk.exe"
         If My.Computer.FileSystem.FileExists(Programa) Then
-            Dim Resultado As String = MsgBox("Tenga en cuenta: " & vbCr & vbCr &
+            Dim Resultado As MsgBoxResult = MsgBox("Tenga en cuenta: " & vbCr & vbCr &
                                              "- Una vez termine su práctica Cierre la ventana del escritorio remoto" & vbCr & vbCr &
                                              "- NO APAGUE EL ESCRITORIO REMOTO ASIGNADO" & vbCr & vbCr &
                                              "- La sesión se cerrará a la hora que termina su práctica" & vbCr & vbCr &
                                              "- Puede copiar y pegar archivos del escritorio de su computadora al escritorio remoto y al contrario" & vbCr & vbCr &
                                              "- Al cerrar la ventana del escritorio remoto deje el comentario con su nombre y correo" & vbCr & vbCr &
                                              "Desea Conectarse al Escritorio Remoto?", vbYesNo, "Ingreso a Escritorio Remoto")
-            If Resultado = 6 And AnydeskIniciado = False Then
+            If Resultado = vbYes And AnydeskIniciado = False Then
                 If Metodo = 1 Then
                     If Equipo IsNot Nothing AndAlso System.Text.RegularExpressions.Regex.IsMatch(Equipo, "^[A-Za-z0-9_@.-]+$") Then
                         RunCommandCom("echo " & Password & " | " & """" & Programa & """" & " " & Equipo & " --with-password", "", True)
@@ -326,9 +326,9 @@ Public Class Form1
         End If
         Turno = HoraIni & "-" & HoraTerm
         Dia = Now.Day
-        If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
+        If Dia.Length = 1 Then Dia = "0" & Dia
         Mes = Now.Month
-        If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
+        If Mes.Length = 1 Then Mes = "0" & Mes
 
         Ano = Now.Year
         Fecha = Dia & "/" & Mes & "/" & Ano
@@ -356,9 +356,9 @@ Public Class Form1
                 Turno = HoraIni & "-" & HoraTerm
                 TurnoSer = HoraIni & "-" & HoraTerm
                 Dia = Now.Day
-                If Dia.Length = 1 Then Dia = "0" & Dia.ToString()
+                If Dia.Length = 1 Then Dia = "0" & Dia
                 Mes = Now.Month
-                If Mes.Length = 1 Then Mes = "0" & Mes.ToString()
+                If Mes.Length = 1 Then Mes = "0" & Mes
                 Ano = Now.Year
                 Fecha = Dia & "/" & Mes & "/" & Ano
 
@@ -413,8 +413,8 @@ Public Class Form1
                     HoraTermsSer = CStr(HoraSer + 2)
                 End If
                 TurnoSer = HoraIniSer & "-" & HoraTermsSer
-                If DiaSer.Length = 1 Then DiaSer = "0" & DiaSer.ToString()
-                If MesSer.Length = 1 Then MesSer = "0" & MesSer.ToString()
+                If DiaSer.Length = 1 Then DiaSer = "0" & DiaSer
+                If MesSer.Length = 1 Then MesSer = "0" & MesSer
                 FechaServidor = DiaSer & "/" & MesSer & "/" & AnoSer
                 TiempoTermina = 60
                 Timer1.Enabled = True
