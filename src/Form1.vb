@@ -73,8 +73,8 @@ Public Class Form1
     Private PosAsistencia, PosReservas, ContadorTiempo As Integer
     Private Dia, Mes, Ano, Fecha, EstadoReserva, DiaSer, MesSer, AnoSer, HoraSer, MinutosSer, Turno, HoraIni, HoraTerm As String 'Fecha de reserva
     Private Bloque, Sala, Equipo, PWIni, PWFin, Password, TextoHora, HoraServidor, FechaServidor As String
-    Private HoraIniSer, HoraTermsSer, TurnoSer As String 'Fecha de reserva
-    'EstadcoCArga es un parametro para saber si tiene una carga de una pagina anterior pendiente de control
+    Private HoraIniSer, HoraTermSer, TurnoSer As String 'Fecha de reserva
+    'EstadoCarga es un parametro para saber si tiene una carga de una pagina anterior pendiente de control
     Private CopiaInfo, PrimeraVez, AnydeskIniciado As Boolean
     Private TiempoTermina As Object
     Private Sub Form1_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
@@ -408,11 +408,11 @@ Public Class Form1
 
 
                 If HoraSer + 2 < 10 Then
-                    HoraTermsSer = "0" & CStr(HoraSer + 2)
+                    HoraTermSer = "0" & CStr(HoraSer + 2)
                 Else
-                    HoraTermsSer = CStr(HoraSer + 2)
+                    HoraTermSer = CStr(HoraSer + 2)
                 End If
-                TurnoSer = HoraIniSer & "-" & HoraTermsSer
+                TurnoSer = HoraIniSer & "-" & HoraTermSer
                 If DiaSer.Length = 1 Then DiaSer = "0" & DiaSer
                 If MesSer.Length = 1 Then MesSer = "0" & MesSer
                 FechaServidor = DiaSer & "/" & MesSer & "/" & AnoSer

@@ -43,9 +43,9 @@ Module Module1
         Process.Start("rundll32.exe", "InetCpl.cpl,ClearMyTracksByProcess 4351")
     End Sub
 
-    Public Function ArchvosIdentico(ByVal Archivo1 As Object, ByRef MD5Archivo1 As Object) As Boolean
+    Public Function ArchivosIdenticos(ByVal Archivo1 As Object, ByRef MD5Archivo1 As Object) As Boolean
         ' Compara Dos archivos uno de ellos en un string y devuelve true o false, si es el mismo md5 o no
-        ArchvosIdentico = False
+        ArchivosIdenticos = False
         Dim md5 As Security.Cryptography.MD5CryptoServiceProvider
         Dim archivo As IO.FileStream
         If My.Computer.FileSystem.FileExists(Archivo1) Then
@@ -64,9 +64,9 @@ Module Module1
             Dim MD5Texto As String
             MD5Texto = str.ToString
             If MD5Texto = MD5Archivo1 Then
-                ArchvosIdentico = True
+                ArchivosIdenticos = True
             Else
-                ArchvosIdentico = False
+                ArchivosIdenticos = False
                 Exit Function
             End If
         End If
