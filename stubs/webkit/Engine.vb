@@ -102,7 +102,7 @@ Namespace Global.Mono.WebKit
 
         Public ReadOnly Property Navigation As INavigation
             Get
-                Return CType(CObj(Me), INavigation)
+                Return CType(Me, INavigation)
             End Get
         End Property
 
